@@ -30,4 +30,5 @@ http {
 }
 CONF
 nginx -p $run -c $run/nginx.conf
+until curl -sf -o /dev/null http://127.0.0.1:8080/Inventory/Report/CRReportReceivePurchase_Sysaria.aspx; do sleep 1; done
 echo "http://127.0.0.1:8080/Inventory/Report/CRReportReceivePurchase_Sysaria.aspx?LangID=1&StaffID=1&StaffRoleID=1&InvenID=1&DocumentShopID=SH&DocumentID=D"
