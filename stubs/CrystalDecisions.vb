@@ -1,6 +1,7 @@
 ' Stand-in for the Crystal Reports renderer, which cannot be had here: the members that the report page calls.
 ' It reads no .rpt file and draws no PDF; the export writes, as UTF-8 plain text, the loaded report's file name,
-' each parameter with its value and every row of every table of the data set.
+' each parameter with its value and every row of every table of the data set. Like the engine, it keeps each loaded
+' report open as a processing job until Close, and refuses to load more than its limit of open jobs.
 Namespace CrystalDecisions.Web
     Public Class CrystalReportViewer
         Inherits UI.Control
@@ -18,9 +19,22 @@ Namespace CrystalDecisions.CrystalReports.Engine
         Private reportPath As String
         Private reportData As DataSet
         Private parameterList As New List(Of String)
+        Private Const JobLimit As Integer = 75
+        Private Shared openJobs As Integer
+        Private isOpen As Boolean
 
         Public Sub Load(ByVal path As String)
+            If Threading.Interlocked.Increment(openJobs) > JobLimit Then
+                Threading.Interlocked.Decrement(openJobs)
+                Throw New InvalidOperationException("The limit of " & JobLimit & " open report jobs has been reached.")
+            End If
+            isOpen = True
             reportPath = path
+        End Sub
+
+        Public Sub Close()
+            If isOpen Then Threading.Interlocked.Decrement(openJobs)
+            isOpen = False
         End Sub
 
         Public Sub SetDataSource(ByVal dataSet As DataSet)

@@ -17,6 +17,10 @@ Public Class ReportTests
         Assert.Contains("MaterialVATType=V; MaterialNetPrice=107.0000; POAmount=10; PONetPrice=107.0000;", report)
         Assert.Contains("MaterialVATType=; MaterialNetPrice=18.0000; POAmount=0; PONetPrice=0.0000;", report)
         Assert.Contains("dtDocSum: SubTotal=360.00000000; Discount=2.0000; NetPrice=358.0000; TotalVAT=23.8000; GrandTotal=381.8000; GrandTotalText=; Diff=3.8000;", report)
+        'each request closes its report, so the engine's limit of open report jobs is never reached
+        For i As Integer = 1 To 80
+            Assert.StartsWith("Report:", GetReport(1, "&DocumentID=2"))
+        Next
     End Sub
 
     <Fact>

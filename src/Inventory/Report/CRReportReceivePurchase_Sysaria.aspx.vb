@@ -85,19 +85,24 @@ Partial Class Inventory_Report_CRReportReceivePurchase_Sysaria
                 issmallunit = CInt(dt.Rows(0)("issmallunit"))
 
                 Dim report As ReportDocument = New ReportDocument()
-                Dim headerField As String = "สั่งซื้อ"
+                Try
+                    Dim headerField As String = "สั่งซื้อ"
 
-                CrReport.Visible = False
-                report.Load(crPath)
-                report.SetDataSource(ds)
-                report.SetParameterValue("ReceiptNo", "ครั้งที่  " & issmallunit)
-                If issmallunit > 1 Then
-                    headerField = "ค้างรับ"
-                End If
-                report.SetParameterValue("HeaderFied", headerField)
-                report.ExportToHttpResponse(ExportFormatType.PortableDocFormat, Response, False, "Document")
+                    CrReport.Visible = False
+                    report.Load(crPath)
+                    report.SetDataSource(ds)
+                    report.SetParameterValue("ReceiptNo", "ครั้งที่  " & issmallunit)
+                    If issmallunit > 1 Then
+                        headerField = "ค้างรับ"
+                    End If
+                    report.SetParameterValue("HeaderFied", headerField)
+                    report.ExportToHttpResponse(ExportFormatType.PortableDocFormat, Response, False, "Document")
+                Finally
+                    report.Close()
+                End Try
             End If
         Catch ex As Exception
+            If Not TypeOf ex Is Threading.ThreadAbortException Then Response.Write(Server.HtmlEncode(ex.Message))
         End Try
     End Sub
 #End Region
