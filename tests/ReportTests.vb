@@ -1,4 +1,4 @@
-'One test for each job of the report page, asked of the site that start.sh serves, with the rows of tests/data.sql
+'One test for each use of the report page, asked of the site that start.sh serves, with the rows of tests/data.sql
 Public Class ReportTests
     Private Function GetReport(ByVal langID As Integer, ByVal documentQuery As String) As String
         Using client As New Net.WebClient With {.Encoding = Text.Encoding.UTF8}
